@@ -1,0 +1,9 @@
+Namespace Cylaza.Mediware.CAS.Domain
+    Public Class SRMarkingDto
+        Public Property IT_Code As String
+        Public Property ITC_Doc_No As String
+        Public Property ITC_Doc_Type As String
+        Public Property ITC_SlNo As String
+        Public Property SicSlno As String
+    End Class
+End Namespace
